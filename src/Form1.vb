@@ -686,7 +686,7 @@ Public Class Form1
             FileOpen(1, Filename, OpenMode.Output)
             rc_row = 0
             rc_column = 0
-            Printheader(1, "Update Attribute in EDOKA_HOST ")
+            Printheader(1, "Update Attribute in EDOKA_ZV ")
 
             gen_count = 0
             For rc_row = 0 To ds.Tables(0).Rows.Count - 1
@@ -820,6 +820,11 @@ Public Class Form1
         If hostchk1.Checked Then
             Insert_Journal("Start fehlende Dokumente in EDOKA_HOST")
             HOST_Fehlende_Dokumente_In_EDOKA_HOST()
+            If ds.Tables(0).Rows.Count > 0 Then
+                Insert_Journal("---> Start Generierung Insert-Statements")
+                HOST_Gen_Insert_Fehlende_Dokumente()
+                Insert_Journal("---> Ende Generierung Insert-Statements")
+            End If
             Insert_Journal("Ende Fehlende Dokumente in EDOKA_HOST")
         End If
         Journal.SelectionStart = Journal.Text.Length
@@ -827,6 +832,11 @@ Public Class Form1
         If hostchk2.Checked Then
             Insert_Journal("Start Überzählige Dokumente in EDOKA_HOST")
             HOST_Ueberzaehlige_Dokumente_In_EDOKA_HOST()
+            If ds.Tables(0).Rows.Count > 0 Then
+                Insert_Journal("---> Start Generierung Delete-Statements")
+                HOST_Gen_Del_Statements()
+                Insert_Journal("---> Ende Generierung Delete-Statements")
+            End If
             Insert_Journal("Ende überzählige Dokumente in EDOKA_HOST")
         End If
         Journal.SelectionStart = Journal.Text.Length
@@ -834,6 +844,14 @@ Public Class Form1
         If hostchk3.Checked Then
             Insert_Journal("Start doppelte Dokumente in EDOKA_HOST")
             HOST_Doppelte_Dokumente_In_EDOKA_HOST()
+            If ds.Tables(0).Rows.Count > 0 Then
+                Insert_Journal("---> Start Generierung Delete-Statements")
+                HOST_Doppelte_Gen_Del_Statements()
+                Insert_Journal("---> Ende Generierung Delete-Statements")
+                Insert_Journal("---> Start Generierung Insert-Statements")
+                HOST_Doppelte_Gen_Ins_Statements()
+                Insert_Journal("---> Ende Generierung Insert-Statements")
+            End If
             Insert_Journal("Ende doppelte Dokumente in EDOKA_HOST")
         End If
         Journal.SelectionStart = Journal.Text.Length
