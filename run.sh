@@ -36,7 +36,7 @@ fi
 dotnet build -v q -nologo stubs/SqlServerStandIn.vbproj
 dotnet stubs/bin/Debug/net10.0/SqlServerStandIn.dll 14330 "Host=$PGHOST;Port=$PGPORT;Username=$PGUSER;Database=$db" &
 standin=$!
-until (echo > /dev/tcp/127.0.0.1/14330) 2> /dev/null; do sleep 0.2; done
+until (echo > /dev/tcp/127.0.0.1/14330) 2> /dev/null; do kill -0 $standin; sleep 0.2; done
 
 # The program's paths use backslashes, its date fields expect dd.MM.yyyy.
 display() {
