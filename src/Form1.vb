@@ -245,6 +245,7 @@ Public Class Form1
     ''' </summary>
     Private Sub ZV_Fehlende_Dokumente_In_EDOKA_ZV()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -262,8 +263,8 @@ Public Class Form1
         Catch ex As System.Exception
             Insert_Journal("-> Fehler!!!" & ex.Message)
         Finally
-            ' Logged from Finally, so a count appears even after an error. It reads ds.Tables(0),
-            ' which only exists once Fill has created Datatable1.
+            ' Logged from Finally, so a count appears even after an error. Datatable1 is added
+            ' before Fill, so after an error ds.Tables(0) is there and empty.
             Insert_Journal("-> Total Datensätze: " & Trim(Str(ds.Tables(0).Rows.Count)))
             conn.Close()
             da.Dispose()
@@ -279,6 +280,7 @@ Public Class Form1
     Private Sub ZV_Gen_Insert_Fehlende_Dokumente()
         Insert_Journal("-----> Start Insert-Statements generieren")
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -356,6 +358,7 @@ Public Class Form1
     ''' </summary>
     Private Sub ZV_Ueberzaehlige_Dokumente_In_EDOKA_ZV()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -420,6 +423,7 @@ Public Class Form1
 
     Private Sub ZV_Doppelte_Dokumente_In_EDOKA_ZV()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -529,6 +533,7 @@ Public Class Form1
 
     Private Sub ZV_Doppelte_Get_Insert_Statements()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -600,6 +605,7 @@ Public Class Form1
     ''' </summary>
     Private Sub ZV_Attribut_Abgleich_Get_Table1()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -631,6 +637,7 @@ Public Class Form1
     ''' </summary>
     Private Sub ZV_Attribut_Abgleich_Get_Table2()
         ds2.Tables.Clear()
+        ds2.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -746,6 +753,7 @@ Public Class Form1
 
     Private Sub ZV_Nicht_Zugeordnete_Partner()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -929,6 +937,7 @@ Public Class Form1
     ''' </summary>
     Private Sub HOST_Fehlende_Dokumente_In_EDOKA_HOST()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -956,6 +965,7 @@ Public Class Form1
     Private Sub HOST_Gen_Insert_Fehlende_Dokumente()
         Insert_Journal("-----> Start Insert-Statements generieren")
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -1023,6 +1033,7 @@ Public Class Form1
     ''' </summary>
     Private Sub HOST_Ueberzaehlige_Dokumente_In_EDOKA_HOST()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -1081,6 +1092,7 @@ Public Class Form1
 
     Private Sub HOST_Doppelte_Dokumente_In_EDOKA_HOST()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
         Dim cmd As New SqlClient.SqlCommand
@@ -1182,6 +1194,7 @@ Public Class Form1
 
     Private Sub HOST_Doppelte_Get_Insert_Statements()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -1249,6 +1262,7 @@ Public Class Form1
     End Sub
     Private Sub HOST_Attribut_Abgleich_Get_Table1()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -1277,6 +1291,7 @@ Public Class Form1
     End Sub
     Private Sub HOST_Attribut_Abgleich_Get_Table2()
         ds2.Tables.Clear()
+        ds2.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -1395,6 +1410,7 @@ Public Class Form1
 
     Private Sub HOST_Nicht_Zugeordnete_Partner_Inhaber()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)
@@ -1454,6 +1470,7 @@ Public Class Form1
 
     Private Sub HOST_Nicht_Zugeordnete_Partner_Zusteller()
         ds.Tables.Clear()
+        ds.Tables.Add("Datatable1")
 
         Dim conn As New SqlClient.SqlConnection
         Dim da As New SqlClient.SqlDataAdapter("", conn)

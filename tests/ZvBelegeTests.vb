@@ -58,4 +58,21 @@ Public Class ZvBelegeTests
         Assert.Contains("-> Total Datensätze: 0", Starte("host", New Date(2030, 1, 1), New Date(2030, 1, 31), 0, 1, 2, 3, 4, 5))
         Assert.Empty(Directory.GetFiles(Scriptpfad()))
     End Sub
+
+    <Fact>
+    Public Sub Datenbankfehler_im_Journal_ohne_Absturz_und_ohne_Datei()
+        Dim datei As String = New ColdAbgleich.Parameters().ApplicationPath() & "Parameters.xml"
+        Dim original As String = File.ReadAllText(datei)
+        File.WriteAllText(datei, original.Replace("127.0.0.1,14330", "127.0.0.1,1;Connect Timeout=1"))
+        Try
+            For Each register As String In {"zv", "host"}
+                Dim journal As String = Starte(register, ab, bis, 0, 1, 2, 3, 4, 5)
+                Assert.Contains("-> Fehler!!!", journal)
+                Assert.Contains("Ende Nicht zugeordnete Dokumente", journal)
+                Assert.Empty(Directory.GetFiles(Scriptpfad()))
+            Next
+        Finally
+            File.WriteAllText(datei, original)
+        End Try
+    End Sub
 End Class
