@@ -702,6 +702,7 @@ Public Class Form1
                 ' The first row whose three key columns differ ends generation at that row.
                 If (rc("nrdoc00") <> rc2("nrdoc00")) Or (rc("nrdot00") <> rc2("nrdot00")) Or (rc("nrauf00") <> rc2("nrauf00")) Then
                     Insert_Journal("---> Fehler!!! Daten Source/Dest nicht synchron: " & rc("nrdot00") & "/" & rc("nrauf00") & "/" & rc("nrdoc00"))
+                    FileClose(1)
                     Exit Sub
                 End If
 
@@ -1353,6 +1354,7 @@ Public Class Form1
                 ' Rows must line up by Dokumentid. The first mismatch ends generation.
                 If rc("Dokumentid") <> rc2("Dokumentid") Then
                     Insert_Journal("---> Fehler!!! Daten Source/Dest nicht synchron: " & rc("dokumentid"))
+                    FileClose(1)
                     Exit Sub
                 End If
 
