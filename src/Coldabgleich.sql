@@ -13,7 +13,7 @@ create table edoka.partner (nrpar00 text primary key);
 
 -- A ZV-Beleg's key is nrdot00 + nrauf00 + nrdoc00. zvbelege_import holds those of the archive.
 create table edoka_zv.zvbelege_data (nrdot00 text not null, nrauf00 text not null, nrdoc00 text not null,
-                                     nrpar00 text not null, datum date not null);
+                                     nrpar00 text, datum date not null);
 create table zvbelege_import (like edoka_zv.zvbelege_data);
 create table tmp_zv (like edoka_zv.zvbelege_data);
 create table tmp_zv_edoka (like edoka_zv.zvbelege_data);

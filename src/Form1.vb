@@ -710,6 +710,9 @@ Public Class Form1
                 ' own UPDATE, with the result-set column name used verbatim as the target column,
                 ' so the procedure's column names must match zvbelege_data.
                 For rc_column = 1 To ds.Tables(0).Columns.Count - 1
+                    ' NULL counts as "", as in the HOST compare.
+                    If rc(rc_column) Is System.DBNull.Value Then rc(rc_column) = ""
+                    If rc2(rc_column) Is System.DBNull.Value Then rc2(rc_column) = ""
                     If rc(rc_column) <> rc2(rc_column) Then
                         Sql = "Update edoka_zv.dbo.zvbelege_data set " & ds.Tables(0).Columns(rc_column).ColumnName & "='" & SqlText(rc(rc_column)) & "'"
                         Sql = Sql & " where nrdot00='" & SqlText(ds.Tables(0).Rows(rc_row)("nrdot00")) & "' "

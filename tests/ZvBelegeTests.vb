@@ -38,9 +38,10 @@ Public Class ZvBelegeTests
     <Fact>
     Public Sub Attributabgleich_nur_fuer_abweichende_Spalten()
         Dim journal As String = Starte("zv", ab, bis, 0, 4)
-        Assert.Contains("---> Anzahl Update-Statements generiert: 2", journal)
+        Assert.Contains("---> Anzahl Update-Statements generiert: 3", journal)
         Assert.Equal({"Update edoka_zv.dbo.zvbelege_data set nrpar00='P''2' where nrdot00='H1'  and nrauf00='A1'  and nrdoc00='X1'",
-                      "Update edoka_zv.dbo.zvbelege_data set datum='2026-01-10' where nrdot00='H2'  and nrauf00='A2'  and nrdoc00='X2'"}, Script(5, "ZV_Attribut_Update"))
+                      "Update edoka_zv.dbo.zvbelege_data set datum='2026-01-10' where nrdot00='H2'  and nrauf00='A2'  and nrdoc00='X2'",
+                      "Update edoka_zv.dbo.zvbelege_data set nrpar00='' where nrdot00='H3'  and nrauf00='A3'  and nrdoc00='X3'"}, Script(5, "ZV_Attribut_Update"))
         Assert.Contains("Update Attribute in EDOKA_ZV", File.ReadAllText(Directory.GetFiles(Scriptpfad(), "5_*")(0)))
     End Sub
 
