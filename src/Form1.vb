@@ -348,6 +348,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("-----> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
 
@@ -417,6 +418,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -486,6 +488,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -527,6 +530,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("-----> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -737,6 +741,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -813,6 +818,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
     End Sub
 
@@ -1027,6 +1033,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("-----> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
 
@@ -1090,6 +1097,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -1152,6 +1160,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -1191,6 +1200,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("-----> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
 
@@ -1390,6 +1400,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
 
     End Sub
@@ -1470,6 +1481,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
     End Sub
 
@@ -1530,6 +1542,7 @@ Public Class Form1
 
         Catch ex As System.Exception
             Insert_Journal("---> Fehler!!!" & ex.Message)
+            FileClose(1)
         End Try
     End Sub
 
