@@ -324,7 +324,7 @@ Public Class Form1
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
             ' The leading digit (1_ to 7_) sorts the script files by step when listed by name.
-            Filename = params.ScriptPath & "\" & "1_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Ins_Fehlende_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "1_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Ins_Fehlende_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Insert fehlende Dokumente in EDOKA_ZV")
@@ -397,7 +397,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "2_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Del_Ueberzaehlige_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "2_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Del_Ueberzaehlige_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Delete überzählige Dokumente in EDOKA_ZV")
@@ -464,7 +464,7 @@ Public Class Form1
             ' Half the rows, because the loop below steps by two.
             ToolProgress.Maximum = ds.Tables(0).Rows.Count / 2
 
-            Filename = params.ScriptPath & "\" & "3_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Del_Doppelte_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "3_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Del_Doppelte_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Delete Doppelte Dokumente in EDOKA_ZV")
@@ -508,7 +508,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count / 2
 
-            Filename = params.ScriptPath & "\" & "4_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Ins_Einzelne_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "4_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Ins_Einzelne_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Insert einzlne Dokumente (Dopplte entfernt) in EDOKA_ZV")
@@ -693,7 +693,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "5_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Attribut_Update.sql"
+            Filename = params.ScriptPath & "\" & "5_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Attribut_Update.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc_row = 0
             rc_column = 0
@@ -804,7 +804,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "6_" & Format(Now, "yyyymmss_hhmmss") & "_ZV_Nicht_zuget_Partner_Inhaber.sql"
+            Filename = params.ScriptPath & "\" & "6_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Nicht_zuget_Partner_Inhaber.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "EDOKA_ZV nicht zugeordnete Partnernr (nrpar00) ")
@@ -1013,7 +1013,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "1_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Ins_Fehlende_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "1_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Ins_Fehlende_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Insert fehlende Dokumente in EDOKA_HOST")
@@ -1078,7 +1078,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "2_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Del_Ueberzaehlige_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "2_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Del_Ueberzaehlige_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Delete überzählige Dokumente in EDOKA_HOST")
@@ -1141,7 +1141,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "3_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Del_Doppelte_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "3_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Del_Doppelte_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Delete Doppelte Dokumente in EDOKA_HOST")
@@ -1179,7 +1179,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "4_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Ins_Einzelne_Dokumente.sql"
+            Filename = params.ScriptPath & "\" & "4_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Ins_Einzelne_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "Insert einzlne Dokumente (Dopplte entfernt) in EDOKA_HOST")
@@ -1354,7 +1354,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "5_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Attribut_Update.sql"
+            Filename = params.ScriptPath & "\" & "5_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Attribut_Update.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc_row = 0
             rc_column = 0
@@ -1467,7 +1467,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "6_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Nicht_zuget_Partner_Inhaber.sql"
+            Filename = params.ScriptPath & "\" & "6_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Nicht_zuget_Partner_Inhaber.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "EDOKA_HOST nicht zugeordnete Partnernr_Inhaber (Inrpar00_Inhaber) ")
@@ -1528,7 +1528,7 @@ Public Class Form1
             ToolProgress.Value = 0
             ToolProgress.Maximum = ds.Tables(0).Rows.Count
 
-            Filename = params.ScriptPath & "\" & "7_" & Format(Now, "yyyymmss_hhmmss") & "_HOST_Nicht_zuget_Partner_Zusteller.sql"
+            Filename = params.ScriptPath & "\" & "7_" & Format(Now, "yyyyMMdd_HHmmss") & "_HOST_Nicht_zuget_Partner_Zusteller.sql"
             FileOpen(1, Filename, OpenMode.Output)
             rc = 0
             Printheader(1, "EDOKA_HOST nicht zugeordnete Partnernr_Zusteller (Inrpar00_Zusteller) ")
