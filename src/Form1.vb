@@ -461,8 +461,8 @@ Public Class Form1
 
         Try
             ToolProgress.Value = 0
-            ' Half the rows, because the loop below steps by two.
-            ToolProgress.Maximum = ds.Tables(0).Rows.Count / 2
+            ' Half the rows, rounded up, because the loop below steps by two.
+            ToolProgress.Maximum = (ds.Tables(0).Rows.Count + 1) \ 2
 
             Filename = params.ScriptPath & "\" & "3_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Del_Doppelte_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
@@ -506,7 +506,7 @@ Public Class Form1
 
         Try
             ToolProgress.Value = 0
-            ToolProgress.Maximum = ds.Tables(0).Rows.Count / 2
+            ToolProgress.Maximum = (ds.Tables(0).Rows.Count + 1) \ 2
 
             Filename = params.ScriptPath & "\" & "4_" & Format(Now, "yyyyMMdd_HHmmss") & "_ZV_Ins_Einzelne_Dokumente.sql"
             FileOpen(1, Filename, OpenMode.Output)
