@@ -48,7 +48,7 @@ Public Class Form1
             End If
         End If
         ' Lets the text box repaint between long synchronous queries. It also dispatches pending
-        ' input, so clicks on either Start button are handled while a run is still in progress.
+        ' input; both Start buttons are disabled while a run is in progress.
         Application.DoEvents()
     End Function
 #End Region
@@ -132,6 +132,8 @@ Public Class Form1
     ''' Runs the checked ZV steps from top to bottom, appending to the existing journal.
     ''' </summary>
     Private Sub ZVStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ZVStart.Click
+        ZVStart.Enabled = False
+        HOST_Start.Enabled = False
         If zvchk0.Checked Then
             Insert_Journal("Start Vergleichstabellen generieren")
             ZV_Gen_Vergleichstabellen()
@@ -195,6 +197,8 @@ Public Class Form1
             ZV_Nicht_Zugeordnete_Dokumente()
             Insert_Journal("Ende Nicht zugeordnete Dokumente")
         End If
+        ZVStart.Enabled = True
+        HOST_Start.Enabled = True
 
     End Sub
     ''' <summary>
@@ -829,6 +833,8 @@ Public Class Form1
     ''' Runs the checked HOST steps. Unlike the ZV handler, it clears the journal first.
     ''' </summary>
     Private Sub HOST_Start_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HOST_Start.Click
+        ZVStart.Enabled = False
+        HOST_Start.Enabled = False
         Journal.Text = ""
         If hostchk0.Checked Then
             Insert_Journal("Start Vergleichstabellen generieren")
@@ -891,6 +897,8 @@ Public Class Form1
             HOST_Nicht_Zugeordnete_Dokumente()
             Insert_Journal("Ende Nicht zugeordnete Dokumente")
         End If
+        ZVStart.Enabled = True
+        HOST_Start.Enabled = True
 
     End Sub
 
