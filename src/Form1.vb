@@ -29,7 +29,7 @@ Public Class Form1
     ''' <summary>
     ''' Appends one entry to the journal, adding a line break first unless the journal is empty.
     ''' </summary>
-    Private Function Insert_Journal(ByVal txt As String)
+    Private Sub Insert_Journal(ByVal txt As String)
         If Journal.Text <> "" Then Journal.Text = Journal.Text & vbCrLf
         ' The check is case-sensitive: "Start" and "Ende" get the current time appended, while
         ' lowercase forms get none.
@@ -50,7 +50,7 @@ Public Class Form1
         ' Lets the text box repaint between long synchronous queries. It also dispatches pending
         ' input; both Start buttons are disabled while a run is in progress.
         Application.DoEvents()
-    End Function
+    End Sub
 #End Region
 
 #Region "Print Header/Footer"
@@ -58,7 +58,7 @@ Public Class Form1
     ''' Writes a four-line comment banner: border, title, timestamp, border. Output always goes to
     ''' file number 1, so the caller must have opened the script as 1.
     ''' </summary>
-    Private Function Printheader(ByVal Filenumber As Integer, ByVal Text As String)
+    Private Sub Printheader(ByVal Filenumber As Integer, ByVal Text As String)
         Dim txt As String
         Dim l As Integer = 0
 
@@ -83,13 +83,13 @@ Public Class Form1
         txt = "/************************************************************************************/"
         PrintLine(1, txt)
 
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Same banner layout as the header, with "End of File" and the date only. It also writes to
     ''' file number 1.
     ''' </summary>
-    Private Function Printfooter(ByVal Filenumber As Integer)
+    Private Sub Printfooter(ByVal Filenumber As Integer)
         Dim txt As String
         Dim l As String
 
@@ -114,7 +114,7 @@ Public Class Form1
         txt = "/************************************************************************************/"
         PrintLine(1, txt)
 
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Prepares a field value for a single-quoted SQL literal by doubling every apostrophe, so it's
