@@ -91,21 +91,21 @@ Public Class Form1
     ''' </summary>
     Private Sub Printfooter(ByVal Filenumber As Integer)
         Dim txt As String
-        Dim l As String
+        Dim l As Integer
 
         txt = "/************************************************************************************/"
         l = Len(txt)
         PrintLine(1, txt)
 
         txt = "/* End of File "
-        Do While Len(txt) < CDbl(l) - 2
+        Do While Len(txt) < l - 2
             txt = txt & " "
         Loop
         txt = txt & "*/"
         PrintLine(1, txt)
 
         txt = "/* " & Now.ToLongDateString
-        Do While Len(txt) < CDbl(l) - 2
+        Do While Len(txt) < l - 2
             txt = txt & " "
         Loop
         txt = txt & "*/"
