@@ -802,7 +802,6 @@ Public Class Form1
 
         Dim Filename As String
         Dim rc As Integer
-        Dim txt As String
 
         Try
             ToolProgress.Value = 0
@@ -1469,7 +1468,6 @@ Public Class Form1
 
         Dim Filename As String
         Dim rc As Integer
-        Dim txt As String
 
         Try
             ToolProgress.Value = 0
@@ -1530,7 +1528,6 @@ Public Class Form1
 
         Dim Filename As String
         Dim rc As Integer
-        Dim txt As String
 
         Try
             ToolProgress.Value = 0
